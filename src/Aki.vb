@@ -65,7 +65,7 @@ Module Aki
 				Else
 					scene = Now.Hour.ToString & "時のカネは鳴ったかのう？"
 				End If
-			Case 15 : scene = "明治天皇がお隠れになったのは…" & CStr(Now.Year - 1868 - 45) & "年くらい前じゃったかのう…"
+			Case 15 : scene = "明治天皇がお隠れになったのは…" & CStr(Now.Year - 1867 - 45) & "年くらい前じゃったかのう…"
 			' Milliseconds since start become whole minutes, so 150000 becomes 2.
 			Case 16 : scene = "この機械が動き出して、" & CStr(Environment.TickCount \ 1000 \ 60) & "分じゃぞ。電気を大切にするんじゃぞ。"
 			Case 17 : scene = My.Computer.Info.OSFullName & "と書いた紙が落ちてたが、いったいなんじゃ?"
