@@ -28,9 +28,10 @@ Public Class StatusVarTests
 	Public Sub LeftClickShowsASaying()
 		Dim form As New Status_Var.Form1
 		form.Show()
+		Dim since As Integer = Environment.TickCount
 		Dim shown = Click(form, MouseButtons.Left)
 		Assert.Equal({form.Virtian.BalloonTipText}, shown)
-		Assert.NotNull(Saying(shown(0), Environment.TickCount))
+		Assert.NotNull(Saying(shown(0), since))
 		Assert.False(form.IsDisposed)
 	End Sub
 
