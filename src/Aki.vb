@@ -66,8 +66,8 @@ Module Aki
 					scene = Now.Hour.ToString & "時のカネは鳴ったかのう？"
 				End If
 			Case 15 : scene = "明治天皇がお隠れになったのは…" & CStr(Now.Year - 1867 - 45) & "年くらい前じゃったかのう…"
-			' Milliseconds since start become whole minutes, so 150000 becomes 2.
-			Case 16 : scene = "この機械が動き出して、" & CStr(Environment.TickCount \ 1000 \ 60) & "分じゃぞ。電気を大切にするんじゃぞ。"
+			' Milliseconds since start, read as unsigned so they stay positive past 24.9 days, become whole minutes, so 150000 becomes 2.
+			Case 16 : scene = "この機械が動き出して、" & CStr((Environment.TickCount And &HFFFFFFFFL) \ 1000 \ 60) & "分じゃぞ。電気を大切にするんじゃぞ。"
 			Case 17 : scene = My.Computer.Info.OSFullName & "と書いた紙が落ちてたが、いったいなんじゃ?"
 			' Bytes become whole megabytes, so 3221225472 becomes 3072.
 			Case 18 : scene = "婆の記憶力は、" & CStr(My.Computer.Info.AvailablePhysicalMemory \ 1024 \ 1024) & "めがばいとじゃ。ふぉふぉふぉ。"

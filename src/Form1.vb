@@ -11,12 +11,13 @@ Public Class Form1
 		Virtian.Icon = My.Resources.Virtian
 		Virtian.Visible = True
 		Virtian.Text = "ステータス婆"
-		' Only the tray icon stays on screen; the form just hosts it.
-		Me.Hide()
+		' Only the tray icon stays on screen; the form just hosts it, hidden once it has been shown.
+		Me.BeginInvoke(New MethodInvoker(AddressOf Me.Hide))
 	End Sub
 	Private Sub Virtian_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Virtian.MouseClick
 		If e.Button = MouseButtons.Right Then
 			Close()
+			Exit Sub
 		End If
 		Virtian.BalloonTipText = MakeScene()
 		Virtian.ShowBalloonTip(1000)

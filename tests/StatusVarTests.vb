@@ -26,6 +26,7 @@ Public Class StatusVarTests
 
 	<Fact>
 	Public Sub LeftClickShowsASaying()
+		Dim app As New Status_Var.My.MyApplication
 		Dim form As New Status_Var.Form1
 		form.Show()
 		Dim since As Integer = Environment.TickCount
@@ -84,7 +85,7 @@ Public Class StatusVarTests
 			If scene = exact(i) OrElse (i = 10 OrElse i = 11) AndAlso scene.Contains(exact(i)) Then Return exact(i)
 		Next
 		Dim minutes = Regex.Match(scene, "^この機械が動き出して、(\d+)分じゃぞ。電気を大切にするんじゃぞ。$")
-		If minutes.Success AndAlso CInt(minutes.Groups(1).Value) >= since \ 60000 AndAlso CInt(minutes.Groups(1).Value) <= Environment.TickCount \ 60000 Then Return "minutes"
+		If minutes.Success AndAlso CInt(minutes.Groups(1).Value) >= (since And &HFFFFFFFFL) \ 60000 AndAlso CInt(minutes.Groups(1).Value) <= (Environment.TickCount And &HFFFFFFFFL) \ 60000 Then Return "minutes"
 		Dim megabytes = Regex.Match(scene, "^婆の記憶力は、(\d+)めがばいとじゃ。ふぉふぉふぉ。$")
 		If megabytes.Success AndAlso Math.Abs(CLng(megabytes.Groups(1).Value) - CLng(New Devices.ComputerInfo().AvailablePhysicalMemory \ 1048576)) < 512 Then Return "megabytes"
 		Return Nothing
